@@ -36,6 +36,8 @@ Partial Public Class Main
         If MidLeft(AppPath, 2) = "\\" Then
             Me.Close()
         Else
+            ' The layout is computed again here, after the form has scaled to its font.
+            Me.Main_Resize(Me, EventArgs.Empty)
             Me.Redraw()
         End If
     End Sub

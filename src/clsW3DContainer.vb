@@ -115,7 +115,7 @@ Public Class clsW3DContainer
                 ' A lone value named "href" holds another container's ID; that container is drawn
                 ' here instead of a leaf.
                 If aVar.Values(1).Name <> "href" Then
-                    neuNode = meNode.Add(aVar.Name & " = " & aVar(1) & "")
+                    neuNode = meNode.Add(aVar.Name & " = " & aVar.Value(1) & "")
                     ' The tag stores the path as star-separated fields, e.g.
                     ' "Container*12*Variable*3*Value*2".
                     neuNode.Tag = "Container*" & WormsID & "*Variable*" & CStr(aVar.ID)
