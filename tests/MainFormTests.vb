@@ -36,7 +36,7 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub SubmitWritesTextValue()
+    Public Sub SubmitWritesTextValueAndAttribute()
         Dim form As Main = OpenSample()
         form.treCont.SelectedNode = FindNode(form.treCont.Nodes, "Health = 100")
         Assert.Equal("100", form.txtEdit.Text)
@@ -49,12 +49,7 @@ Public Class MainFormTests
         Assert.Contains("<Value>250</Value>", PackageOf(form).Data)
         Assert.True(Unsaved)
         Assert.Equal("Health = 250", form.treCont.SelectedNode.Text)
-        CloseSaved(form)
-    End Sub
-
-    <Fact>
-    Public Sub SubmitWritesAttribute()
-        Dim form As Main = OpenSample()
+        ' An attribute of a self-closing tag, made shorter so the rewrite must not skip the next one.
         form.treCont.SelectedNode = FindNode(form.treCont.Nodes, "x = 10")
         Assert.Equal("10", form.txtEdit.Text)
         form.txtEdit.Text = "7"
