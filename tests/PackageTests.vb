@@ -55,7 +55,7 @@ Public Class PackageTests
 
     <Fact>
     Public Sub LoadReportsObjectOutsideXomObjects()
-        Dim file As String = Path.ChangeExtension(SamplePackage(), "xml")
+        Dim file As String = SamplePackage()
         IO.File.WriteAllText(file, "<?xml version='1.0'?><xomArchive><Stray id='S'/></xomArchive>")
         Dim package As New clsW3DPackage
         Assert.Equal("Error", AnswerMsgBox(Sub() package.Load(file), DialogResult.OK))
