@@ -175,6 +175,8 @@ Partial Public Class Main
             ' reselected and scrolled into view.
             SelNode = Nothing
             Me.treCont.BeginUpdate()
+            ' Mono's Nodes.Clear keeps a selected node that sits below another one selected.
+            Me.treCont.SelectedNode = Nothing
             Me.treCont.Nodes.Clear()
             Dim Item As clsW3DContainer
             For Each Item In WPack.Container

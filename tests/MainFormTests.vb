@@ -56,6 +56,13 @@ Public Class MainFormTests
         form.butOK.PerformClick()
         Assert.Contains("<Spawn x='7' y='20' z='30'/>", PackageOf(form).Data)
         Assert.Equal("x = 7", form.treCont.SelectedNode.Text)
+        ' Opening another package must not look the old nested selection up in the new one.
+        Dim other As String = Path.Combine(Path.GetDirectoryName(SamplePackage()), "other.xml")
+        File.WriteAllText(other, "<?xml version='1.0'?><xomArchive><xomObjects><XDataBank id='Sea'><Depth>9</Depth></XDataBank></xomObjects></xomArchive>")
+        PackageOf(form).Load(other)
+        form.Redraw()
+        Assert.Equal({"Depth = 9"}, NodeTexts(form.treCont.Nodes))
+        Assert.False(form.butOK.Enabled Or form.txtEdit.Enabled)
         CloseSaved(form)
     End Sub
 
