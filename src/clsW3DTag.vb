@@ -175,6 +175,7 @@ Public Class clsW3DTag
             If Len(VarValue) > 0 Then _
             DelFromText(_Content, VarValue, _S + 1, 1)
             AddToText(_Content, _S + 1, Vars(i).Value)
+            _C = InStr(_S + 1, _Content, "'") ' the new value may differ in length
 
             _E = InStr(_C + 1, _Content, " ")
             _D = InStr(_E + 1, _Content, "=")

@@ -20,6 +20,13 @@ Public Class PackageTests
         Assert.Equal(3, closing.TagNum)
         closing.NextTag(True)
         Assert.False(closing.isLoaded)
+        ' Save rewrites name and attributes; a shorter value must not shift the next attribute.
+        Dim spawn As New clsW3DTag("<a/><Spawn x='10' y='20' z='30'/><b/>", 2)
+        spawn.Name = "Spot"
+        spawn.Vars(1).SetValue("7")
+        spawn.Save()
+        Assert.Equal("Spot", spawn.Name)
+        Assert.Equal("Spot x='7' y='20' z='30'", spawn.Content)
     End Sub
 
     <Fact>
