@@ -13,7 +13,7 @@ Public Class clsFile
 
     ReadOnly Property Length() As Integer
         Get
-            Return UBound(aBytes) 'get length of file
+            Return If(Unloaded, 0, aBytes.Length) 'get length of file
         End Get
     End Property
 
@@ -32,8 +32,7 @@ Public Class clsFile
         If Not doAdd Then Clear() 'if we aren't adding then clear out vars
         Filename = aFilename
         FNum = OpenFileForRead(Filename, False)
-        ' End stops the whole program here, not just this load.
-        If FNum = 0 Then MsgBox("File '" & Filename & "' could not be opened!", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, "Error") : End
+        If FNum = 0 Then MsgBox("File '" & Filename & "' could not be opened!", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, "Error") : Exit Sub
         If Not doAdd Then 'we are loading a file, not adding
             ReDim aBytes(LOF(FNum) - 1) : Unloaded = False
             FileGet(FNum, aBytes)
@@ -55,7 +54,7 @@ Public Class clsFile
         If Filename = "" Then MsgBox("You need to specify a Filename!", MsgBoxStyle.OKOnly + MsgBoxStyle.Critical, "File Error") : Exit Sub 'no filename
         ' Defaults to everything from StartOffset to the end, e.g. 100 bytes from offset 20 saves
         ' 80.
-        If aLength = -1 Then aLength = UBound(aBytes) - StartOffset + 1 'if we haven't specified the max length then save all that we can.
+        If aLength = -1 Then aLength = Length - StartOffset 'if we haven't specified the max length then save all that we can.
         If FileIsPresent(Filename) Then 'if the filename is present, then rename it - prevents unintentional destruction of files!
             tPos = GetLast(Filename, ".") : tPos = Len(Filename) - tPos
             tName = MidLeft(Filename, -tPos) & "old"

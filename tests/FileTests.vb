@@ -16,11 +16,14 @@ Public Class FileTests
         buffer.AddByte(7)
         buffer.Load(extra, True)
         Assert.Equal(New Byte() {100, 0, 1, 200, 3, 4, 5, 7, 8, 9}, buffer.getBytes())
+        Assert.Equal(10, buffer.Length)
         buffer.Save()
         Assert.Equal(buffer.getBytes(), File.ReadAllBytes(extra))
         Assert.Equal(New Byte() {8, 9}, File.ReadAllBytes(Path.Combine(folder, "extra.old")))
         buffer.Save(name, 3, 2)
         Assert.Equal(New Byte() {200, 3}, File.ReadAllBytes(name))
+        ' A missing file is reported and the program goes on.
+        Assert.Equal("Error", AnswerMsgBox(Sub() buffer.Load(Path.Combine(folder, "missing.bin")), DialogResult.OK))
     End Sub
 
 End Class
