@@ -80,45 +80,55 @@ Friend Class DrawMaster
     Friend Sub Clear()
         If noInit() = True Then Exit Sub
 
-        aTarget.CreateGraphics.Clear(aTarget.BackColor)
+        Using g As Graphics = aTarget.CreateGraphics
+            g.Clear(aTarget.BackColor)
+        End Using
     End Sub
 
     Friend Sub ForceRedraw()
-        aTarget.CreateGraphics.Flush(FlushIntention.Sync)
+        aTarget.Refresh()
     End Sub
 
     Friend Sub DrawPoint(ByVal X As Single, ByVal Y As Single)
         If noInit() = True Then Exit Sub
 
         ' Graphics has no point method, so a one-pixel line is drawn.
-        aTarget.CreateGraphics.DrawLine(Pen, X, Y, X + 1, Y)
+        Using g As Graphics = aTarget.CreateGraphics
+            g.DrawLine(Pen, X, Y, X + 1, Y)
+        End Using
     End Sub
 
     Friend Sub DrawLine(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single)
         If noInit() = True Then Exit Sub
 
-        aTarget.CreateGraphics.DrawLine(Pen, X1, Y1, X2, Y2)
+        Using g As Graphics = aTarget.CreateGraphics
+            g.DrawLine(Pen, X1, Y1, X2, Y2)
+        End Using
     End Sub
 
     Friend Sub DrawCircle(ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, Optional ByVal Fill As Boolean = False)
         If noInit() = True Then Exit Sub
-        If Fill = False Then
-            ' X and Y are the centre, e.g. X 50 with Width 20 starts at 40.
-            aTarget.CreateGraphics.DrawEllipse(Pen, X - Width / 2, Y - Height / 2, Width, Height)
-        Else
-            aTarget.CreateGraphics.FillEllipse(Brush, X - Width / 2, Y - Height / 2, Width, Height)
-        End If
+        Using g As Graphics = aTarget.CreateGraphics
+            If Fill = False Then
+                ' X and Y are the centre, e.g. X 50 with Width 20 starts at 40.
+                g.DrawEllipse(Pen, X - Width / 2, Y - Height / 2, Width, Height)
+            Else
+                g.FillEllipse(Brush, X - Width / 2, Y - Height / 2, Width, Height)
+            End If
+        End Using
     End Sub
 
     Friend Sub DrawBox(ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single, Optional ByVal Fill As Boolean = False)
         If noInit() = True Then Exit Sub
 
-        If Fill = False Then
-            ' X2 and Y2 are passed as width and height, not as the far corner.
-            aTarget.CreateGraphics.DrawRectangle(Pen, X1, Y1, X2, Y2)
-        Else
-            aTarget.CreateGraphics.FillRectangle(Brush, X1, Y1, X2, Y2)
-        End If
+        Using g As Graphics = aTarget.CreateGraphics
+            If Fill = False Then
+                ' X2 and Y2 are passed as width and height, not as the far corner.
+                g.DrawRectangle(Pen, X1, Y1, X2, Y2)
+            Else
+                g.FillRectangle(Brush, X1, Y1, X2, Y2)
+            End If
+        End Using
     End Sub
 
     Private Function noInit() As Boolean
