@@ -257,7 +257,7 @@ Public Class clsW3DTag
             isLoaded = False
             Return False
         Else
-            Return Load(FileText, TagNum)
+            Return Load(FileText, TagNum + 1) ' the tag at S follows the TagNum counted before it
         End If
 
     End Function

@@ -224,7 +224,7 @@ ErrorCatch:
             tmp2 = Mid(tmp, cPos + Len(pString2))
             tmp = tmp1 + pString3 + tmp2
 
-            cPos = cPos + 1
+            cPos = cPos + Len(pString3)
         Loop
     End Function
 
@@ -270,6 +270,7 @@ ErrorCatch:
             tmp1 = Mid(tmp, 1, cPos - 1)
             tmp2 = Mid(tmp, cPos + Len(pString2))
             tmp = tmp1 + pString3 + tmp2
+            cPos = cPos + Len(pString3) - 1 ' go on after the inserted text
 
 NextItem:
             ' Moving on by one character lets the next InStr find a later occurrence after a
@@ -370,10 +371,10 @@ NextItem:
         Next
 
         If Len(pString1) = Len(pString2) Then SmallerWord = 0
-        ' When the words match up to the shorter length, the shorter word gets 2 and the longer
-        ' gets 1, so "ab" against "abc" gives 2.
-        If Len(pString1) < Len(pString2) Then SmallerWord = 2
-        If Len(pString1) > Len(pString2) Then SmallerWord = 1
+        ' When the words match up to the shorter length, the shorter word sorts first, so "ab"
+        ' against "abc" gives 1.
+        If Len(pString1) < Len(pString2) Then SmallerWord = 1
+        If Len(pString1) > Len(pString2) Then SmallerWord = 2
     End Function
 
     'add or take off characters from string
@@ -694,9 +695,7 @@ Recheck:
                 TmpS = ""
             End If
 
-            ' Only one character past the line end is skipped, so a Symbol longer than one
-            ' character leaves its remainder at the start of the next line.
-            StartPos = LineEnd + 2
+            StartPos = LineEnd + 1 + Len(Symbol)
 
             'vorsicht meist steht der Base64Code alleine zwischen benen
             'diese muss mit dieser Funktion herausgesucht werden

@@ -196,6 +196,7 @@ errHandler:
         Dim ChrValue As Byte
         If Length > 0 Then
             For aPointer = 0 To Length - 1
+                If Offset + aPointer > UBound(ByteArray) Then Exit For
                 ChrValue = GetByte(ByteArray, Offset + aPointer)
                 If ChrValue = 0 Then Exit For
                 GetString = GetString & VB.Chr(ChrValue)
@@ -301,13 +302,12 @@ errHandler:
     End Function
 
     Friend Function FindString2(ByRef ByteArray() As Byte, ByRef StartOffset As Integer, ByVal FindValue As String) As Integer
-        ' find given string in given Byte array using binary search (returns 0-based offset, or -1 if not found)
-        ' no success :-(
+        ' find given string in given Byte array (returns 0-based offset, or -1 if not found)
         Dim anOff As Integer = StartOffset
         Dim retVal As Integer = -1
         Do
             ' find 1st letter of string
-            anOff = Array.BinarySearch(ByteArray, anOff, UBound(ByteArray) - anOff + 1, Asc(VB.Mid(FindValue, 1, 1)))
+            anOff = Array.IndexOf(ByteArray, CByte(Asc(VB.Mid(FindValue, 1, 1))), anOff)
             If anOff >= 0 Then
                 ' 1st letter found, compare whole string
                 If GetString(ByteArray, anOff, VB.Len(FindValue)) = FindValue Then
@@ -374,6 +374,7 @@ errHandler:
         tFile.Close()
         Exit Function
 errHandler:
+        If tFile IsNot Nothing Then tFile.Close()
         MsgBox("Error opening '" & Path & "' for read.", MsgBoxStyle.Critical, "Error")
     End Function
 

@@ -11,7 +11,7 @@ Friend Module modGraph
     Friend Function Negative(ByVal theColor As Color, Optional ByVal NeverZero As Boolean = False) As Color
         If Not NeverZero Then
             Negative = Color.FromArgb(255 - theColor.R, 255 - theColor.G, 255 - theColor.B)
-        Else : Negative = Color.FromArgb(256 - theColor.R, 256 - theColor.G, 256 - theColor.B)
+        Else : Negative = Color.FromArgb(Math.Min(255, 256 - theColor.R), Math.Min(255, 256 - theColor.G), Math.Min(255, 256 - theColor.B))
         End If
     End Function
 

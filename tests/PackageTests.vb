@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.IO
 
 ''' <summary>The rules that opening and editing a package rest on.</summary>
@@ -20,6 +21,8 @@ Public Class PackageTests
         Assert.Equal(3, closing.TagNum)
         closing.NextTag(True)
         Assert.False(closing.isLoaded)
+        Assert.True(closing.LoadByPos(text, 1))
+        Assert.Equal("Spawn", closing.Name)
         ' Save rewrites name and attributes; a shorter value must not shift the next attribute.
         Dim spawn As New clsW3DTag("<a/><Spawn x='10' y='20' z='30'/><b/>", 2)
         spawn.Name = "Spot"
@@ -84,6 +87,17 @@ Public Class PackageTests
         Assert.Equal("x='1' y=''", text)
         AddToText(text, 10, "42")
         Assert.Equal("x='1' y='42'", text)
+        Assert.Equal("", Replace("aaaa", "aa", ""))
+        Assert.Equal("a a b", Replace2("a b", "a", "a a"))
+        Assert.Equal(CByte(1), SmallerWord("ab", "abc"))
+    End Sub
+
+    <Fact>
+    Public Sub HelpersSearchBytesAndInvertColours()
+        Dim bytes As Byte() = System.Text.Encoding.ASCII.GetBytes("zebra ab")
+        Assert.Equal(6, FindString2(bytes, 0, "ab"))
+        Assert.Equal(-1, FindString(bytes, 0, "abc"))
+        Assert.Equal(Color.White.ToArgb(), Negative(Color.Black, True).ToArgb())
     End Sub
 
 End Class
