@@ -1,7 +1,6 @@
 Option Strict On
 Option Explicit On
 
-Imports System.Drawing.Drawing2D
 
 ''' <summary>
 ''' Each call draws through a fresh CreateGraphics, so nothing is kept: the next repaint of the
