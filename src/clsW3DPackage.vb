@@ -121,7 +121,7 @@ Public Class clsW3DPackage
         Filename = newFilename
         Clear()
 
-        Data = file2Text(aFilename)
+        Data = File2Text(aFilename)
         W3DT = New clsW3DTag(Data, 1) ' prepare "?XML"
 
 
@@ -196,7 +196,7 @@ Public Class clsW3DPackage
             If FileIsPresent(OldFilename) Then Kill(OldFilename)
             Rename(Filename, OldFilename)
         End If
-        text2File(Data, Filename)
+        Text2File(Data, Filename)
 
         Unsaved = False
 
