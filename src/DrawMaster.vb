@@ -67,7 +67,7 @@ Friend Class DrawMaster
 
         Set(value As Boolean)
             ' Only layout is suspended or resumed; painting is not affected.
-            If CBool(value) Then
+            If value Then
                 aTarget.ResumeLayout()
             Else
                 aTarget.SuspendLayout()

@@ -107,11 +107,10 @@ Partial Public Class Main
             Dim Var As String = GetWordSymbol(cCont, 2, "*")
             Dim V1 As Integer = CInt(GetWordSymbol(cCont, 4, "*"))
             Dim V2 As Integer = CInt(GetWordSymbol(cCont, 6, "*"))
-            Dim NodeText As String = CStr(treCont.SelectedNode.Text)
-            Dim VarName As String = GetWordSymbol(NodeText, 1, " =")
+            Dim VarName As String = GetWordSymbol(treCont.SelectedNode.Text, 1, " =")
             ' The tag is kept in SelTag, so Submit writes to the variable chosen here even though
             ' Redraw replaces the tree nodes.
-            modPackage.SelTag = CStr(treCont.SelectedNode.Tag)
+            modPackage.SelTag = cCont
             If Steps = 4 Then
                 Me.ActivateChange(VarName, WPack.Container(Var).Vars(V1).Value)
             ElseIf Steps = 6 Then

@@ -115,7 +115,7 @@ Public Class clsW3DContainer
                 ' A lone value named "href" holds another container's ID; that container is drawn
                 ' here instead of a leaf.
                 If aVar.Values(1).Name <> "href" Then
-                    neuNode = meNode.Add(aVar.Name & " = " & aVar.Value(1) & "")
+                    neuNode = meNode.Add(aVar.Name & " = " & aVar.Value(1))
                     ' The tag stores the path as star-separated fields, e.g.
                     ' "Container*12*Variable*3*Value*2".
                     neuNode.Tag = "Container*" & WormsID & "*Variable*" & CStr(aVar.ID)
@@ -128,7 +128,7 @@ Public Class clsW3DContainer
                 neuNode = meNode.Add(aVar.Name & " (" & CStr(aVar.Values.Count) & ")")
 
                 For Each aValue As aValueS In aVar.Values
-                    Dim neuNode2 As TreeNode = neuNode.Nodes.Add(aValue.Name & " = " & CStr(aValue.Value) & "")
+                    Dim neuNode2 As TreeNode = neuNode.Nodes.Add(aValue.Name & " = " & aValue.Value)
                     neuNode2.Tag = "Container*" & WormsID & "*Variable*" & CStr(aVar.ID) & "*Value*" & aValue.ID
 
                     CheckSel(neuNode2)
@@ -145,7 +145,7 @@ Public Class clsW3DContainer
             Parent.Container(SubID).DrawNodes(neuNode.Nodes, Complex, True)
         ElseIf Vars(getVarID("Value")).Values.Count = 1 Then
             If Vars(getVarID("Value")).Values(1).Name <> "href" Then
-                Dim neuNode As TreeNode = meNode.Add(Vars(getVarID("Name")).Value & " = " & Vars(getVarID("Value")).Value & "")
+                Dim neuNode As TreeNode = meNode.Add(Vars(getVarID("Name")).Value & " = " & Vars(getVarID("Value")).Value)
                 neuNode.Tag = "Container*" & WormsID & "*Variable*" & CStr(getVarID("Value"))
                 CheckSel(neuNode)
             End If
@@ -154,7 +154,7 @@ Public Class clsW3DContainer
 
             Dim Node As TreeNode
             For Each obj As aValueS In Vars(getVarID("Value")).Values
-                Node = neuNode.Nodes.Add(obj.Name & " = " & CStr(obj.Value) & "")
+                Node = neuNode.Nodes.Add(obj.Name & " = " & obj.Value)
                 Node.Tag = "Container*" & WormsID & "*Variable*" & CStr(getVarID("Value")) & "*Value*" & obj.ID
 
                 CheckSel(Node)

@@ -85,10 +85,8 @@ Public Class clsW3DTag
 
     Public ReadOnly Property CalcEndPos(Optional ByVal aStartPos As Integer = -1) As Integer
         Get
-            Dim C As Integer
             ' Recomputes the start itself, so it must get the same argument as CalcStartPos.
-            C = InStr(CalcStartPos(aStartPos) + 1, theText, ">")
-            Return C
+            Return InStr(CalcStartPos(aStartPos) + 1, theText, ">")
         End Get
     End Property
 

@@ -37,16 +37,16 @@ Module modMath
                         Return 0
                 End Select
             Case 1
-                Return CDbl(Math.Pow(Math.Abs(Number), (1 / CDbl(aWurzel))))
+                Return Math.Pow(Math.Abs(Number), (1 / aWurzel))
             Case -1
                 If aWurzel > 0 Then
                     Select Case CLng(System.Math.Abs(aWurzel)) And 1
                         Case 0
                             MsgBox("Root Calculation Error!", MsgBoxStyle.Critical, "Root Calculation Error")
                         Case 1
-                            Return CDbl(-Math.Pow(Math.Abs(Number), (1 / CDbl(aWurzel))))
+                            Return -Math.Pow(Math.Abs(Number), (1 / aWurzel))
                     End Select
-                Else : Return CDbl(-Math.Pow(Math.Abs(Number), (1 / CDbl(aWurzel))))
+                Else : Return -Math.Pow(Math.Abs(Number), (1 / aWurzel))
                 End If
         End Select
 
@@ -56,7 +56,7 @@ Module modMath
     '>>Return True / False depending whether Value is of the power of two<<
     Friend Function isBase2(Value As Long) As Boolean
         ' The log of 0 or a negative value is not finite, so those return False.
-        If (Math.Log(CDbl(Value), 2) Mod 1 = 0) Or (Value <= 2 And Value >= 1) Then Return True
+        If (Math.Log(Value, 2) Mod 1 = 0) Or (Value <= 2 And Value >= 1) Then Return True
         Return False
     End Function
 

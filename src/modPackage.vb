@@ -6,8 +6,7 @@ Module modPackage
 
     Public ReadOnly Property ProgramName() As String
         Get
-            Dim Output As String = ProgName & " " & ProgVer
-            Return Output
+            Return ProgName & " " & ProgVer
         End Get
     End Property
 
