@@ -17,7 +17,7 @@ errHandler:
         Exit Function
     End Function
 
-#Region "Get..."
+#Region "Get... (file)"
     ' Get functions for files
 
     Friend Function GetByte(ByRef FileNum As Integer, ByRef Offset As Integer) As Byte
@@ -91,7 +91,7 @@ errHandler:
     End Function
 #End Region
 
-#Region "Set_123 functions"
+#Region "Set... (file)"
     ' Set byte in file
     Friend Sub SetByte(ByRef FileNum As Integer, ByRef Offset As Integer, ByRef aWert As Byte)
         ' FilePut positions are 1-based, so Offset is 0-based here too.
@@ -160,7 +160,7 @@ errHandler:
     End Sub
 #End Region
 
-#Region "Get_123 functions"
+#Region "Get... (Byte array)"
     ' Read functions for Byte arrays
     Friend Function GetByte(ByRef ByteArray() As Byte, ByRef Offset As Integer) As Byte
         Return ByteArray(Offset)
@@ -213,7 +213,7 @@ errHandler:
     End Function
 #End Region
 
-#Region "Set_123 functions"
+#Region "Set... (Byte array)"
     ' Set functions for Byte array
     Friend Sub SetByte(ByRef ByteArray() As Byte, ByRef Offset As Integer, ByRef aWert As Byte)
         ByteArray(Offset) = aWert
