@@ -104,7 +104,7 @@ Public Class clsW3DPackage
     Public Function Load(ByVal newFilename As String) As Boolean
         Dim W3DT As clsW3DTag
         Dim LastOrd As Integer
-        Dim Files_TCList As Boolean = True
+        Dim MoreTags As Boolean = True
         Dim XOMContainer As clsW3DContainer
 
         If Not FileIsPresent(newFilename) Then
@@ -128,7 +128,7 @@ Public Class clsW3DPackage
         ' LastOrd is the nesting depth: +1 for each opening tag and -1 for each closing or
         ' self-closing one. The declaration ends in "?>" and is never counted as closed, so
         ' XOMArchive sits at 2, XOMObjects at 3 and each object at 4.
-        While Files_TCList
+        While MoreTags
             If Not W3DT.isTerminator Then LastOrd += 1
             Select Case LCase(W3DT.Name)
                 Case "?xml"
@@ -182,7 +182,7 @@ Public Class clsW3DPackage
             ' The tag object is reused. The loop stops at the closing XOMArchive or when no
             ' further tag is found.
             W3DT.NextTag(True)
-            Files_TCList = W3DT.isLoaded
+            MoreTags = W3DT.isLoaded
         End While
 
 
